@@ -1,0 +1,59 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class AppAnalyse
+#Region "Windows Form Designer generated code "
+	<System.Diagnostics.DebuggerNonUserCode()> Public Sub New()
+		MyBase.New()
+		'This call is required by the Windows Form Designer.
+		InitializeComponent()
+		UserControl_Initialize()
+	End Sub
+	'UserControl overrides dispose to clean up the component list.
+	<System.Diagnostics.DebuggerNonUserCode()> Protected Overloads Overrides Sub Dispose(ByVal Disposing As Boolean)
+		If Disposing Then
+			If Not components Is Nothing Then
+				components.Dispose()
+			End If
+		End If
+		MyBase.Dispose(Disposing)
+	End Sub
+	'Required by the Windows Form Designer
+	Private components As System.ComponentModel.IContainer
+	Public ToolTip1 As System.Windows.Forms.ToolTip
+	Friend WithEvents TreeView As AxComctlLib.AxTreeView
+	'NOTE: The following procedure is required by the Windows Form Designer
+	'It can be modified using the Windows Form Designer.
+	'Do not modify it using the code editor.
+	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+		Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(AppAnalyse))
+		Me.components = New System.ComponentModel.Container
+		Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
+		Me.TreeView = New AxComctlLib.AxTreeView
+		Me.SuspendLayout()
+		'
+		'ToolTip1
+		'
+		Me.ToolTip1.Active = True
+		CType(Me.TreeView, System.ComponentModel.ISupportInitialize).BeginInit()
+		'
+		'AppAnalyse
+		'
+		Me.ClientSize = New System.Drawing.Size(226, 226)
+		Me.Location = New System.Drawing.Point(0, 0)
+		Me.Font = New System.Drawing.Font("Arial", 8!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.Name = "AppAnalyse"
+		'
+		'TreeView
+		'
+		Me.TreeView.OcxState = CType(resources.GetObject("TreeView.OcxState"), System.Windows.Forms.AxHost.State)
+		Me.TreeView.Size = New System.Drawing.Size(225, 225)
+		Me.TreeView.Location = New System.Drawing.Point(0, 0)
+		Me.TreeView.TabIndex = 0
+		Me.TreeView.Name = "TreeView"
+		Me.Controls.Add(Me.TreeView)
+		CType(Me.TreeView, System.ComponentModel.ISupportInitialize).EndInit()
+		Me.ResumeLayout(False)
+		Me.PerformLayout()
+
+	End Sub
+#End Region
+End Class
