@@ -36,6 +36,8 @@ Public Class AppAnalyse
 		lngChildHwnd = AppAnalyse_API.GetWindow(lngDeskWindowHWND, AppAnalyse_API.GW_CHILD)
 		' Node keys are "#" plus the handle and must be unique, so old nodes are cleared first.
 		TreeView.Nodes.Clear()
+		' A document holds one root element, so each scan starts a new one.
+		XmlObject = New MSXML.DOMDocument
 
 		newElement = XmlObject.createElement("window")
 		xmlnewElement = XmlObject.appendChild(CType(newElement, IXMLDOMNode))

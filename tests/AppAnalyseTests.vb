@@ -27,6 +27,23 @@ Public Class AppAnalyseTests
 		End Using
 	End Sub
 
+	<Fact> Public Sub RefreshListsTheWindowsOfNow()
+		Dim control As New Remote.AppAnalyse
+		Dim key As String
+		Using form As New Form With {.Text = "AppAnalyse refreshed form"}
+			form.Show()
+			Application.DoEvents()
+			key = "#" & form.Handle.ToString()
+			control.Refresh()
+			Assert.NotNull(Scan(control).SelectSingleNode("/window/window[Text='AppAnalyse refreshed form']"))
+			Assert.Equal("AppAnalyse refreshed form", CType(control.Controls(0), TreeView).Nodes.Find(key, True).Single().Parent.Text)
+		End Using
+		Application.DoEvents()
+		control.Refresh()
+		Assert.Null(Scan(control).SelectSingleNode("/window/window[Text='AppAnalyse refreshed form']"))
+		Assert.Empty(CType(control.Controls(0), TreeView).Nodes.Find(key, True))
+	End Sub
+
 	<Fact> Public Sub TreeFillsTheControlWhenResized()
 		Dim control As New Remote.AppAnalyse
 		control.Size = New Drawing.Size(400, 300)
