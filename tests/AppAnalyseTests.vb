@@ -24,6 +24,7 @@ Public Class AppAnalyseTests
 			Assert.Equal("#1", client.Text)
 			Assert.Equal("AppAnalyse test form", client.Parent.Text)
 			Assert.Equal("desktop", client.Parent.Parent.Text)
+			Assert.All(client.Parent.Parent.Nodes.Cast(Of TreeNode).Where(Function(n) n.Text.StartsWith("#")), Sub(n) Assert.Equal("#" & (n.Index + 1), n.Text))
 		End Using
 	End Sub
 
