@@ -29,7 +29,7 @@ Public Class AppAnalyse
 	Public Overrides Sub Refresh()
 		Dim lngDeskWindowHWND, lngChildHwnd As Object
 
-		Dim xmlnewElement, NewParent As IXMLDOMNode
+		Dim xmlnewElement As IXMLDOMNode
 		Dim newElement As IXMLDOMElement
 
 		lngDeskWindowHWND = AppAnalyse_API.GetDesktopWindow
@@ -40,7 +40,7 @@ Public Class AppAnalyse
 		XmlObject = New MSXML.DOMDocument
 
 		newElement = XmlObject.createElement("window")
-		xmlnewElement = XmlObject.appendChild(CType(newElement, IXMLDOMNode))
+		xmlnewElement = XmlObject.appendChild(newElement)
 		' No parent handle is passed here, so the desktop becomes the tree root.
 		AppendAnalysis(xmlnewElement, lngDeskWindowHWND)
 
