@@ -79,7 +79,6 @@ Public Class AppAnalyse
 		Dim L, i As Integer
 		Dim RECT As AppAnalyse_API.RECT
 		Dim ZNode As Object
-		Dim cForText As String
 		Dim TextAttributeWidth, TextAttributeHeigth, TextAttributeLeft, TextAttributeTop, TextAttributeText As Object
 		Dim hWndRef As System.Runtime.InteropServices.HandleRef
 		Dim textBuffer As System.Text.StringBuilder
@@ -100,8 +99,7 @@ Public Class AppAnalyse
 		' Room for the terminating null; e.g. "OK" gives L 2, buffer 3, and 2 copied.
 		textBuffer = New System.Text.StringBuilder(L + 1)
 		i = AppAnalyse_API.SendMessage(hWndRef, AppAnalyse_API.WM_GETTEXT, New IntPtr(L + 1), textBuffer).ToInt32()
-		cForText = textBuffer.ToString()
-		TextAttributeText.Text = Microsoft.VisualBasic.Left(cForText, i)
+		TextAttributeText.Text = Microsoft.VisualBasic.Left(textBuffer.ToString(), i)
 
 		Parent_Renamed.appendChild(TextAttributeWidth)
 		Parent_Renamed.appendChild(TextAttributeHeigth)
