@@ -78,7 +78,7 @@ Public Class AppAnalyse
 	Private Function AppendAnalysis(ByRef Parent_Renamed As IXMLDOMNode, ByRef childHwnd As Object, Optional ByRef parentHwnd As Object = Nothing, Optional ByRef ZCount As Object = Nothing) As Object
 		Dim L, i As Integer
 		Dim RECT As AppAnalyse_API.RECT
-		Dim ZNode As Object
+		Dim NodeText As Object
 		Dim TextAttributeWidth, TextAttributeHeigth, TextAttributeLeft, TextAttributeTop, TextAttributeText As Object
 		Dim hWndRef As System.Runtime.InteropServices.HandleRef
 		Dim textBuffer As System.Text.StringBuilder
@@ -111,11 +111,11 @@ Public Class AppAnalyse
 			TreeView.Nodes.Add( , , "#" & childHwnd, "desktop")
 		Else
 			If TextAttributeText.Text = "" Then
-				ZNode = "#" & ZCount
+				NodeText = "#" & ZCount
 			Else
-				ZNode = TextAttributeText.Text
+				NodeText = TextAttributeText.Text
 			End If
-			TreeView.Nodes.Add("#" & parentHwnd, ComctlLib.TreeRelationshipConstants.tvwChild, "#" & childHwnd, ZNode)
+			TreeView.Nodes.Add("#" & parentHwnd, ComctlLib.TreeRelationshipConstants.tvwChild, "#" & childHwnd, NodeText)
 		End If
 
 	End Function
