@@ -10,9 +10,6 @@ Public Class AppAnalyse
 
 	Public XmlObject As MSXML.DOMDocument
 
-	''' <summary>
-	''' Must exist before Refresh builds elements from it.
-	''' </summary>
 	Private Sub UserControl_Initialize()
 		XmlObject = New MSXML.DOMDocument
 		Refresh()
